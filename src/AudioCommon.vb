@@ -39,6 +39,7 @@ Public Class AudioCommon
     Public Function InitDriveType(ByRef pDriverType As Integer) As Boolean
         Try
             AudioDjStudio1.InitDriversType(pDriverType)
+            Return True
         Catch ex As Exception
 
         End Try
@@ -50,6 +51,7 @@ Public Class AudioCommon
             ' changes the driver type for later calls.
             AudioDjStudio1.InitDriversType(3)
             pNoOfASIODevices = AudioDjStudio1.ASIO.DeviceGetCount()
+            Return True
         Catch ex As Exception
 
         End Try
