@@ -4,7 +4,7 @@
 ''' </summary>
 Module Example
     Sub Main(pArgs As String())
-        Dim lStudio As New AudioDjStudio.AudioDjStudio({New AudioDjStudio.AudioDjStudio.OutputDevice("Speakers", 2, 0), New AudioDjStudio.AudioDjStudio.OutputDevice("Studio out", 8, 1)}, {"ASIO card"}, {"Monitor 0", "Monitor 1"})
+        Dim lStudio As New AudioDjStudio({("Speakers", 2S, 0), ("Studio out", 8S, 1)}, {"ASIO card"}, {"Monitor 0", "Monitor 1"})
         Dim lAudio As New AudioCommon.AudioCommon()
         Dim lDriverType As Integer = 1, lAsioCount As Short, lDevices As New AudioCommon.CmdObj()
 

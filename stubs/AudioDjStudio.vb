@@ -11,16 +11,6 @@ Public Class AudioDjStudio
         Paused
     End Enum
 
-    Public Class OutputDevice
-        Public Desc As String, Speakers As Short, DriverType As Integer
-
-        Public Sub New(pDesc As String, pSpeakers As Short, pDriverType As Integer)
-            Desc = pDesc
-            Speakers = pSpeakers
-            DriverType = pDriverType
-        End Sub
-    End Class
-
     Public Class Player
         Public Status As PlayerStatus, Device, Duration As Integer, Tempo As Single, Pitch, Volume As Short
         Public Normalization As Boolean
@@ -62,13 +52,10 @@ Public Class AudioDjStudio
         End Sub
     End Class
 
-    Public Class VideoWindow
-        Public Handle As IntPtr, Player, X, Y, Width, Height As Integer
-    End Class
-
     ' Video output on the same players as the sound.
     Public Class VideoPlayer
-        Public Windows As New Dictionary(Of Integer, VideoWindow)
+        ' Each window's player, handle, x, y, width and height, by its id.
+        Public Windows As New Dictionary(Of Integer, Object()), Activations As Integer
         Private lStudio As AudioDjStudio
 
         Public Sub New(pStudio As AudioDjStudio)
@@ -76,7 +63,7 @@ Public Class AudioDjStudio
         End Sub
 
         Public Sub VideoWindowAdd(pPlayer As Integer, pId As Integer, pHandle As IntPtr, pX As Integer, pY As Integer, pWidth As Integer, pHeight As Integer)
-            Windows(pId) = New VideoWindow With {.Player = pPlayer, .Handle = pHandle, .X = pX, .Y = pY, .Width = pWidth, .Height = pHeight}
+            Windows(pId) = {pPlayer, pHandle, pX, pY, pWidth, pHeight}
         End Sub
 
         Public Function LoadForTempoChange(pPlayer As Integer, pPath As String) As Integer
@@ -132,6 +119,7 @@ Public Class AudioDjStudio
 
         Public Sub FullscreenMonitorActivate(pPlayer As Integer, pMonitor As Integer, pActivate As Boolean)
             lStudio.Players(pPlayer).Monitors(pMonitor) = pActivate
+            Activations += 1
         End Sub
 
         Public Sub FullscreenMonitorRemove(pPlayer As Integer, pMonitor As Integer)
@@ -139,10 +127,10 @@ Public Class AudioDjStudio
         End Sub
     End Class
 
-    Public OutputDevices As OutputDevice(), MonitorNames As String(), DriverType As Integer
+    Public OutputDevices As (Desc As String, Speakers As Short, DriverType As Integer)(), MonitorNames As String(), DriverType As Integer
     Public ASIO As New AsioDrivers(), DisplayVideoPlayer As VideoPlayer, Players As New List(Of Player)
 
-    Public Sub New(pOutputDevices As OutputDevice(), pAsioDrivers As String(), pMonitorNames As String())
+    Public Sub New(pOutputDevices As (String, Short, Integer)(), pAsioDrivers As String(), pMonitorNames As String())
         OutputDevices = pOutputDevices
         ASIO.Drivers = pAsioDrivers
         MonitorNames = pMonitorNames
@@ -186,9 +174,8 @@ Public Class AudioDjStudio
 
     ' Puts a sound file on a player, stopped at 0: the part that AudioCommon leaves to its caller.
     Public Sub LoadSound(pPlayer As Integer, pPath As String)
-        Dim lDuration As Integer = GetSoundFileDuration(pPath)
+        Players(pPlayer).Duration = GetSoundFileDuration(pPath)
         Players(pPlayer).Status = PlayerStatus.Stopped
-        Players(pPlayer).Duration = lDuration
         Players(pPlayer).Position = 0
     End Sub
 
