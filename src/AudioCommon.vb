@@ -24,7 +24,6 @@ Public Class AudioCommon
     ''' </summary>
     Public Function CheckOutPutDevice() As Integer
         Try
-            Dim iRetCode As Integer = -1
             Dim nTotalOutPutDevices As Integer = AudioDjStudio1.GetOutputDevicesCount
 
             If nTotalOutPutDevices = 0 Then
