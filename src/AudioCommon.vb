@@ -100,9 +100,9 @@ Public Class AudioCommon
                     lobjAudioCommonObjects.InputOutPutDevicesList.Add(lInputOutPutDevices)
                 Next
             End If
-            Return 1
+            Return True
         Catch ex As Exception
-            Return 0
+            Return False
         End Try
     End Function
 
